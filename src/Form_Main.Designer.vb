@@ -160,7 +160,7 @@ Partial Class Form_Main
                     Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.Label_Info.Location = New System.Drawing.Point(25, 2)
         Me.Label_Info.Name = "Label_Info"
-        Me.Label_Info.Size = New System.Drawing.Size(190, 13)
+        Me.Label_Info.Size = New System.Drawing.Size(190, 16)
         Me.Label_Info.Text = "Pocket Dictionary"
         Me.Label_Info.TextAlign = System.Drawing.ContentAlignment.TopCenter
         '
