@@ -145,7 +145,7 @@ Partial Class Form_Main
         'Picture_Left
         '
         Me.Picture_Left.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
-                    Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+                    Or System.Windows.Forms.AnchorStyles.Left), System.Windows.Forms.AnchorStyles)
         Me.Picture_Left.Image = CType(resources.GetObject("Picture_Left.Image"), System.Drawing.Image)
         Me.Picture_Left.Location = New System.Drawing.Point(0, 0)
         Me.Picture_Left.Name = "Picture_Left"

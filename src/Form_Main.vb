@@ -111,7 +111,7 @@ Public Class Form_Main
     ' Load dictionary file and read dictionary index.
     Private Sub LoadIndex()
         Dim ABinaryRead As System.IO.BinaryReader
-        Dim AFileStream As System.IO.FileStream
+        Dim AFileStream As System.IO.FileStream = Nothing
         Dim AException As Exception
 
 
@@ -159,6 +159,10 @@ Public Class Form_Main
             Label_Info.Text = ""
             Web.DocumentText = ADictionaryHeader & "<font color=red>ERROR</font>: Could not read dictionary file.<br>Possible causes:<br>-Dictionary database is corupted<br>-You don't have enough RAM memory free space."
             Exit Sub
+        Finally
+            If AFileStream IsNot Nothing Then
+                AFileStream.Close()
+            End If
         End Try
 
 
@@ -266,11 +270,12 @@ Public Class Form_Main
         Dim bX As Integer
         Dim bCount As Integer = 0
         Dim bLoop As Integer = 0
-        Dim bTicks As UInt32
+        Dim bTicks As Long
 
         ' Flags
         Dim bChar1, bChar2 As Char
         Dim bPosition1, bPosition2 As UInt32
+        Dim AFileStream As System.IO.FileStream = Nothing
 
         If bDictionaryLoaded = False Then
             Web.DocumentText = ADictionaryHeader & "<font color=red>ERROR</font>: No dictionary selected. Please tap Menu->Dictionaries to select a dictionary."
@@ -313,7 +318,7 @@ Public Class Form_Main
             bTextHTML = "<center><b>" & AFileName & "</b></center><br>"
 
             ' Read dictionary
-            Dim AFileStream As New System.IO.FileStream(AFilePath & "\" & AFileName & ".ev2", System.IO.FileMode.Open, System.IO.FileAccess.Read)
+            AFileStream = New System.IO.FileStream(AFilePath & "\" & AFileName & ".ev2", System.IO.FileMode.Open, System.IO.FileAccess.Read)
             Dim ABinaryRead As New System.IO.BinaryReader(AFileStream)
 
             ' Number of records displayed
@@ -336,6 +341,13 @@ Public Class Form_Main
             ' Both characters must be a to z. For example, "ab" gives 0 * 26 + 1 = 1, read at 228
             ' + 1 * 8 = 236.
             bX = (Asc(bChar1) - Asc("a")) * 26 + Asc(bChar2) - Asc("a")
+
+            ' Outside the 676 entries no word is indexed, so nothing can match.
+            If bX < 0 Or bX > 675 Then
+                Me.Label_Info.Text = ""
+                Web.DocumentText = bTextHTML & "No results for <font color=blue>" & ASearch & "</font>."
+                Exit Sub
+            End If
 
             ' Reads 16 bytes: this entry's two values, then the next entry's two; the next entry's
             ' second value ends this entry's word list.
@@ -438,7 +450,13 @@ Public Class Form_Main
             Web.DocumentText = bTextHTML
 
         Catch AException As Exception
+            Me.Label_Info.Text = ""
+            Web.DocumentText = ADictionaryHeader & "<font color=red>ERROR</font>: Could not read dictionary file."
             Exit Sub
+        Finally
+            If AFileStream IsNot Nothing Then
+                AFileStream.Close()
+            End If
         End Try
     End Sub
 

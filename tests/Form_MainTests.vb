@@ -118,6 +118,8 @@ Public Class Form_MainTests
         Assert.Contains("<b>cattle</b> = cows on a farm<br>", AForm.Web.DocumentText)
         Assert.DoesNotContain("dog", AForm.Web.DocumentText)
         Assert.StartsWith("Records: 1-3 ", AForm.Label_Info.Text)
+        ' The search has let go of the file.
+        System.IO.File.Open(AFilePath & "/Animals.ev2", IO.FileMode.Open, IO.FileAccess.ReadWrite, IO.FileShare.None).Close()
 
         Search(AForm, "cow")
 
@@ -184,7 +186,7 @@ Public Class Form_MainTests
     End Sub
 
     <Fact>
-    Public Sub SearchNeedsADictionaryAndTwoLetters()
+    Public Sub SearchNeedsAReadableDictionaryAndTwoLetters()
         Dim AForm = Open()
 
         Search(AForm, "cat")
@@ -193,6 +195,11 @@ Public Class Form_MainTests
         Pick(AForm, "Animals")
         Search(AForm, "a ")
         Assert.Contains("Please enter at least two characters in the search box.", AForm.Web.DocumentText)
+
+        System.IO.File.Delete(AFilePath & "/Animals.ev2")
+        Search(AForm, "cat")
+        Assert.Contains("Could not read dictionary file.", AForm.Web.DocumentText)
+        Assert.Equal("", AForm.Label_Info.Text)
     End Sub
 
 End Class
