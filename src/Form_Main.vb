@@ -265,7 +265,7 @@ Public Class Form_Main
         Dim bPositionStart, bPositionLast As UInt32
         Dim bLength As Integer
         Dim bDictionaryText As String
-        Dim bDictionainaryDefinition As String
+        Dim bDictionaryDefinition As String
         Dim bTextHTML As String
         Dim bX As Integer
         Dim bCount As Integer = 0
@@ -414,9 +414,9 @@ Public Class Form_Main
                 ' Read definition from dictionary.
                 AFileStream.Seek(5644 + ADictionaryDefinition + ADictionaryWords * 6 + bIndex, System.IO.SeekOrigin.Begin)
 
-                bDictionainaryDefinition = New String(ABinaryRead.ReadChars(bDefinitionSize))
+                bDictionaryDefinition = New String(ABinaryRead.ReadChars(bDefinitionSize))
 
-                bTextHTML += "<b>" & bDictionaryText & "</b> = " & bDictionainaryDefinition & "<br>" & vbCrLf
+                bTextHTML += "<b>" & bDictionaryText & "</b> = " & bDictionaryDefinition & "<br>" & vbCrLf
 
                 bCount += 1
 
