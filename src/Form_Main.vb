@@ -4,8 +4,8 @@
 ''' </summary>
 Public Class Form_Main
 
-    ' Buffer for storing dictionary definitions
-    Public List_Definitions() As String
+    ' Buffer for storing dictionary words
+    Public List_Words() As String
     ' Is dictionary loaded ?
     Public bDictionaryLoaded As Boolean = False
 
@@ -22,7 +22,7 @@ Public Class Form_Main
     ''' </summary>
     Public ALimit As Integer = 0
     ''' <summary>
-    ''' Two-letter key of the word list now held in List_Definitions; empty means nothing is cached.
+    ''' Two-letter key of the word list now held in List_Words; empty means nothing is cached.
     ''' </summary>
     Public ALastSearch As String = ""
     Public ADictionaryVersion As String = "Pocket Dictionary 2.4"
@@ -375,7 +375,7 @@ Public Class Form_Main
 
                 ' Words are separated by "`"; a word's place in this array plus bPosition1 gives
                 ' its record number.
-                List_Definitions = ABuffer.Split("`")
+                List_Words = ABuffer.Split("`")
 
                 ABuffer = ""
 
@@ -385,9 +385,9 @@ Public Class Form_Main
             ALastSearch = Mid(ASearch, 1, 2)
 
 
-            For bX = 0 To List_Definitions.Length - 1
+            For bX = 0 To List_Words.Length - 1
 
-                bDictionaryText = Me.List_Definitions(bX)
+                bDictionaryText = Me.List_Words(bX)
 
                 ' Shorter words cannot match, and Substring would throw on them.
                 If Len(bDictionaryText) < bLength Then
