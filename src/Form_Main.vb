@@ -262,7 +262,7 @@ Public Class Form_Main
         Dim bIndex As UInt32
         Dim bDefinitionSize As UInt16
         ' Position in index.
-        Dim bPositionStart, bPositionLast As UInt32
+        Dim bNextFirstRecord, bListEnd As UInt32
         Dim bLength As Integer
         Dim bDictionaryText As String
         Dim bDictionaryDefinition As String
@@ -274,7 +274,7 @@ Public Class Form_Main
 
         ' Flags
         Dim bChar1, bChar2 As Char
-        Dim bPosition1, bPosition2 As UInt32
+        Dim bFirstRecord, bListStart As UInt32
         Dim AFileStream As System.IO.FileStream = Nothing
 
         If bDictionaryLoaded = False Then
@@ -308,10 +308,10 @@ Public Class Form_Main
         Try
 
             ' Buffer for storing word position.
-            bPosition1 = 0
-            bPositionStart = 0
-            bPosition2 = 0
-            bPositionLast = 0
+            bFirstRecord = 0
+            bNextFirstRecord = 0
+            bListStart = 0
+            bListEnd = 0
 
 
             ' Start definition search.
@@ -353,11 +353,11 @@ Public Class Form_Main
             ' second value ends this entry's word list.
             AFileStream.Seek(228 + bX * 8, System.IO.SeekOrigin.Begin)
 
-            bPosition1 = ABinaryRead.ReadUInt32()
-            bPosition2 = ABinaryRead.ReadUInt32()
+            bFirstRecord = ABinaryRead.ReadUInt32()
+            bListStart = ABinaryRead.ReadUInt32()
 
-            bPositionStart = ABinaryRead.ReadUInt32()
-            bPositionLast = ABinaryRead.ReadUInt32()
+            bNextFirstRecord = ABinaryRead.ReadUInt32()
+            bListEnd = ABinaryRead.ReadUInt32()
 
 
             ' HEADER. Start definition list
@@ -366,14 +366,14 @@ Public Class Form_Main
             ' Read definition list if not already done.
             If ALastSearch <> Mid(ASearch, 1, 2) Then
 
-                AFileStream.Seek(5644 + bPosition2, System.IO.SeekOrigin.Begin)
+                AFileStream.Seek(5644 + bListStart, System.IO.SeekOrigin.Begin)
 
                 Dim ABuffer As String
 
                 ' ReadChars counts decoded characters, not bytes.
-                ABuffer = New String(ABinaryRead.ReadChars(bPositionLast - bPosition2))
+                ABuffer = New String(ABinaryRead.ReadChars(bListEnd - bListStart))
 
-                ' Words are separated by "`"; a word's place in this array plus bPosition1 gives
+                ' Words are separated by "`"; a word's place in this array plus bFirstRecord gives
                 ' its record number.
                 List_Words = ABuffer.Split("`")
 
@@ -406,7 +406,7 @@ Public Class Form_Main
                 End If
 
                 ' Read definition offset, definitions size and definition from dictionary.
-                AFileStream.Seek(5644 + ADictionaryDefinition + (bX + bPosition1) * 6, System.IO.SeekOrigin.Begin)
+                AFileStream.Seek(5644 + ADictionaryDefinition + (bX + bFirstRecord) * 6, System.IO.SeekOrigin.Begin)
 
                 bIndex = ABinaryRead.ReadUInt32()
                 bDefinitionSize = ABinaryRead.ReadUInt16()
