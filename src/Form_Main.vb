@@ -54,7 +54,6 @@ Public Class Form_Main
     Private Sub SettingsRead()
         Dim AFile As String
         Dim ARead As System.IO.StreamReader
-        Dim ALine As String
         Dim AException As Exception
 
         Try
@@ -69,8 +68,7 @@ Public Class Form_Main
 
             ' Only the first line is used; it holds the dictionary name without extension.
             While ARead.Peek <> -1
-                ALine = ARead.ReadLine()
-                AFileName = ALine
+                AFileName = ARead.ReadLine()
                 Exit While
             End While
 
@@ -221,15 +219,12 @@ Public Class Form_Main
     ' Menu item "select dictionary".
     Private Sub Menu_Dict_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Menu_Dict.Click
         Dim AMenuItem As System.Windows.Forms.MenuItem
-        Dim ADictionary As String
 
         ' The item text is the file name without ".ev2", the same form AFileName uses.
         AMenuItem = sender
 
-        ADictionary = AMenuItem.Text
-
         ' Set new dictionary name
-        AFileName = ADictionary
+        AFileName = AMenuItem.Text
 
         ' Load dictionary index
         LoadIndex()
