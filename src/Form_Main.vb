@@ -149,8 +149,6 @@ Public Class Form_Main
 
             ADictionaryDefinition = ABinaryRead.ReadUInt32()
 
-            AFileStream.Close()
-
             bDictionaryLoaded = True
 
         Catch AException
