@@ -63,7 +63,7 @@ Public Class Engine
                 AView = New TextBox With {.Multiline = True, .ReadOnly = True, .ScrollBars = ScrollBars.Vertical, .Dock = DockStyle.Fill}
                 Control.FromHandle(ACall.GetArg(0)).Controls.Add(AView)
                 AResult = True
-            Case "get_Document", "get_DocumentElement"
+            Case "get_Document", "get_DocumentElement", "get_Navigation"
                 AResult = New Engine(AReturn, ABrowser).GetTransparentProxy()
             Case "get_OuterHTML"
                 AResult = ABrowser.AHTML
